@@ -40,4 +40,14 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+
+        Friend ReadOnly Property Settings() As Global.OPOS_POSMSR_Register.My.MySettings
+            Get
+                Return Global.OPOS_POSMSR_Register.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
