@@ -74,6 +74,26 @@ Friend Module Harness
     End Function
 
     ''' <summary>
+    ''' An answer to the setting dialog: the device name and the index in the port list, then OK.
+    ''' </summary>
+    Friend Function OkWith(ByVal deviceName As String, Optional ByVal portIndex As Integer = 0) As Action(Of frmSetting)
+        Return Sub(setting)
+                   setting.txtDeviceName.Text = deviceName
+                   setting.cboPort.SelectedIndex = portIndex
+                   setting.btnOK.PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>
+    ''' A frmMain, shown over the registry as it stands; its start shows no message.
+    ''' </summary>
+    Friend Function StartMain() As frmMain
+        Dim main As New frmMain
+        Assert.Empty(Answering(AddressOf main.Show))
+        Return main
+    End Function
+
+    ''' <summary>
     ''' Raises a control's event the way a user's click does, through its protected On... method.
     ''' </summary>
     Friend Sub UserEvent(ByVal control As Control, ByVal onEvent As String)
