@@ -3,8 +3,7 @@ Public Class StartTests
     <Fact>
     Public Sub StartListsModelsDevicesAndTheControlObjectState()
         ResetRegistry({"POS1", "POS2"})
-        Using main As New frmMain
-            Assert.Empty(Answering(AddressOf main.Show))
+        Using main As frmMain = StartMain()
             Assert.Matches("^OPOS POSMSR Register-Qu V\d+\.\d+R\d+$", main.Text)
             Assert.Equal({"MJR243", "MSR250-RS232", "MSR250-HID", "MSRHK", "MSRHK-HID"}, main.lstModelName.Items.Cast(Of String)())
             Assert.Equal(0, main.lstModelName.SelectedIndex)
@@ -14,8 +13,7 @@ Public Class StartTests
         End Using
 
         Registry.ClassesRoot.CreateSubKey(ControlKey & "\InprocServer32").Close()
-        Using main As New frmMain
-            Assert.Empty(Answering(AddressOf main.Show))
+        Using main As frmMain = StartMain()
             Assert.True(main.chkRegControlObject.Checked)
         End Using
     End Sub
