@@ -14,6 +14,7 @@ Public Class frmMain
 
         If oZenbeLio002RegKey Is Nothing Then
             MessageBox.Show("register key is null", "OPOS POSMSR Register", MessageBoxButtons.OK)
+            btnUnreg.Enabled = False
         Else
             Dim saDeviceName As String()
             Dim sDeviceName As String
@@ -226,7 +227,7 @@ Public Class frmMain
 
         Try
             o_sPortName = CType(rk.GetValue("Port"), String)
-            o_sModel = CType(rk.GetValue("Model"), String)
+            o_sModel = CType(rk.GetValue("Model", o_sModel), String)
             ' A missing Debug value converts to 0.
             i_Debug = System.Convert.ToInt32(rk.GetValue("Debug"))
         Catch ex As Exception

@@ -100,6 +100,16 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
+    Public Sub EditOfADeviceWithoutAModelValueKeepsTheDefaultModel()
+        ResetRegistry({"Old"})
+        Using main As frmMain = StartMain()
+            Assert.Empty(Answering(Sub() UserEvent(main.lstDeviceName, "OnDoubleClick"), OkWith("New")))
+            Assert.Equal({"New"}, Devices(main))
+            Assert.Equal({"MSR250", "New"}, {"Model", "DeviceName"}.Select(Function(name) Value("New", name)))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UnregisterDeletesTheKeyAndKeepsTheSelectionInTheList()
         ResetRegistry({"A", "B", "C"})
         Using main As frmMain = StartMain()

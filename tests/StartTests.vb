@@ -19,11 +19,12 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub StartWithoutTheServiceKeySaysSo()
+    Public Sub StartWithoutTheServiceKeySaysSoAndOffersNothingToUnregister()
         ResetRegistry({})
         Registry.LocalMachine.DeleteSubKey(ServiceKey)
         Using main As New frmMain
             Assert.Equal({"register key is null"}, Answering(AddressOf main.Show))
+            Assert.False(main.btnUnreg.Enabled)
         End Using
     End Sub
 
