@@ -36,6 +36,7 @@ Public Class frmMain
             Catch ex As Exception
 
             End Try
+            oZenbeLio002RegKey.Close()
         End If
     End Sub
 
@@ -48,6 +49,7 @@ Public Class frmMain
         If oZenbeLio002RegKey Is Nothing Then
             Return False
         Else
+            oZenbeLio002RegKey.Close()
             Return True
         End If
     End Function
@@ -181,6 +183,10 @@ Public Class frmMain
         Catch ex As Exception
             MsgBox(ex.ToString)
             Return False
+        Finally
+            If rk IsNot Nothing Then
+                rk.Close()
+            End If
         End Try
     End Function
 
@@ -232,6 +238,10 @@ Public Class frmMain
             i_Debug = System.Convert.ToInt32(rk.GetValue("Debug"))
         Catch ex As Exception
             MsgBox(ex.ToString)
+        Finally
+            If rk IsNot Nothing Then
+                rk.Close()
+            End If
         End Try
 
     End Sub
@@ -263,9 +273,9 @@ Public Class frmMain
 
                 If .IsOK = True Then
                     NewDeviceName = .DeviceName
-                    ' The duplicate check runs only when the name changes, because an unchanged
-                    ' name would always match its own list entry.
-                    If NewDeviceName <> OldDeviceName Then
+                    ' The duplicate check runs only when the name changes other than in case,
+                    ' because such a name would always match its own list entry.
+                    If String.Compare(NewDeviceName, OldDeviceName, True) <> 0 Then
                         If DeviceNotDuplicated(.DeviceName) = False Then
                             MsgBox("[" & NewDeviceName & "] is already used.", vbOKOnly + vbExclamation)
                             Return
@@ -273,7 +283,9 @@ Public Class frmMain
                             ' The old key is deleted before the new one is written, so a rename
                             ' leaves no leftover key and an unchanged name is rewritten from an
                             ' empty key.
-                            DeleteDeviceFromReg(OldDeviceName)
+                            If DeleteDeviceFromReg(OldDeviceName) = False Then
+                                Return
+                            End If
                         End If
                     Else
                         DeleteDeviceFromReg(OldDeviceName)
@@ -311,7 +323,9 @@ Public Class frmMain
     Private Sub btnUnreg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnreg.Click
         Dim index As Integer
         With Me.lstDeviceName
-            DeleteDeviceFromReg(.Text)
+            If DeleteDeviceFromReg(.Text) = False Then
+                Return
+            End If
             ' The index is read before removal so that the selection stays at the same position,
             ' or moves to the new last item; removing index 2 of 3 selects index 1.
             index = .SelectedIndex

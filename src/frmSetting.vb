@@ -88,6 +88,7 @@ Public Class frmSetting
                 i += 1
             End If
         Next
+        rk.Close()
         o_iPortCount = i
     End Sub
 
@@ -241,6 +242,8 @@ Public Class frmSetting
         OpenCOMM()
         ' If opening failed, OpenCOMM has already shown the error and there is nothing to close.
         If mResultCode = 0 Then
+            ' Bytes already waiting are read first, so that only a reply to the command counts.
+            iBytes = Math.Min(mSP.BytesToRead, baBuff.Length)
             mSP.Read(baBuff, 0, iBytes)
             If txtModelName.Text = "MSR211" Then
                 mSP.RtsEnable = True
