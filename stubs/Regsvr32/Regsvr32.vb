@@ -5,7 +5,6 @@
 '   Regsvr32.exe "<folder>\OPOSMSR.ocx" /u /s   removes HKCR\CLSID\{clsid}
 ' A file that does not exist registers nothing and ends with exit code 3, as regsvr32 does when it
 ' cannot load the file.
-Imports Microsoft.Win32
 
 Module Regsvr32
 
