@@ -10,16 +10,16 @@ Public Class frmMain
     ''' Each subkey under the service key is one device, named by its key.
     ''' </summary>
     Private Sub Initial_lstDeviceName()
-        Dim oZenbeLio002RegKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\OLEforRetail\ServiceOPOS\MSR", True)
+        Dim oRegKey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\OLEforRetail\ServiceOPOS\MSR", True)
 
-        If oZenbeLio002RegKey Is Nothing Then
+        If oRegKey Is Nothing Then
             MessageBox.Show("register key is null", "OPOS POSMSR Register", MessageBoxButtons.OK)
             btnUnreg.Enabled = False
         Else
             Dim saDeviceName As String()
             Dim sDeviceName As String
             Try
-                saDeviceName = oZenbeLio002RegKey.GetSubKeyNames()
+                saDeviceName = oRegKey.GetSubKeyNames()
 
                 With lstDeviceName
                     .Items.Clear()
@@ -36,7 +36,7 @@ Public Class frmMain
             Catch ex As Exception
 
             End Try
-            oZenbeLio002RegKey.Close()
+            oRegKey.Close()
         End If
     End Sub
 
@@ -44,12 +44,12 @@ Public Class frmMain
     ''' The control counts as registered when its InprocServer32 key exists under this CLSID.
     ''' </summary>
     Private Function CCOisRegistered() As Boolean
-        Dim oZenbeLio002RegKey As RegistryKey = Registry.ClassesRoot.OpenSubKey("CLSID\{CCB90122-B81E-11D2-AB74-0040054C3719}\InprocServer32", True)
+        Dim oRegKey As RegistryKey = Registry.ClassesRoot.OpenSubKey("CLSID\{CCB90122-B81E-11D2-AB74-0040054C3719}\InprocServer32", True)
 
-        If oZenbeLio002RegKey Is Nothing Then
+        If oRegKey Is Nothing Then
             Return False
         Else
-            oZenbeLio002RegKey.Close()
+            oRegKey.Close()
             Return True
         End If
     End Function
