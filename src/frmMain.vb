@@ -226,7 +226,7 @@ Public Class frmMain
         End With
     End Sub
 
-    Private Sub GetDeviceInfo(ByVal i_sOldDeviceName As String, ByRef o_sPortName As String, ByRef o_sModel As String, ByRef i_Debug As Integer)
+    Private Sub GetDeviceInfo(ByVal i_sOldDeviceName As String, ByRef o_sPortName As String, ByRef o_sModel As String, ByRef o_Debug As Integer)
 
         Dim rk As RegistryKey
         rk = Registry.LocalMachine.OpenSubKey("SOFTWARE\OLEforRetail\ServiceOPOS\MSR\" & i_sOldDeviceName, True)
@@ -235,7 +235,7 @@ Public Class frmMain
             o_sPortName = CType(rk.GetValue("Port"), String)
             o_sModel = CType(rk.GetValue("Model", o_sModel), String)
             ' A missing Debug value converts to 0.
-            i_Debug = System.Convert.ToInt32(rk.GetValue("Debug"))
+            o_Debug = System.Convert.ToInt32(rk.GetValue("Debug"))
         Catch ex As Exception
             MsgBox(ex.ToString)
         Finally
