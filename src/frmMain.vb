@@ -58,7 +58,6 @@ Public Class frmMain
         Dim filever As System.Reflection.Assembly
         filever = System.Reflection.Assembly.GetExecutingAssembly()
         Dim objVer As FileVersionInfo = FileVersionInfo.GetVersionInfo(filever.Location)
-        Dim CurrentVer As String = objVer.FileVersion
 
         Me.Text = "OPOS POSMSR Register-Qu V" & objVer.ProductMajorPart & "." & objVer.ProductMinorPart & "R" & objVer.ProductPrivatePart
 
@@ -248,7 +247,6 @@ Public Class frmMain
 
     Private Sub lstDeviceName_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstDeviceName.DoubleClick
         Dim RetDebug As Integer
-        Dim RetDeviceName As String
         Dim RetPort As String
         Dim RetModelName As String
 
