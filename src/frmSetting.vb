@@ -36,7 +36,7 @@ Public Class frmSetting
         Catch oExcpt
             mPortOpen = False
             mResultCode = -1
-            MsgBox(oExcpt.Message.ToString)
+            MsgBox(oExcpt.Message)
         End Try
     End Sub
 
@@ -80,11 +80,9 @@ Public Class frmSetting
                 bIfUsb = True
             End If
             If bIfUsb Then
-                Dim oName As String
-                oName = CStr(rk.GetValue(sValueName))
                 ReDim Preserve o_sPortName(i)
 
-                o_sPortName(i) = CStr(oName)
+                o_sPortName(i) = CStr(rk.GetValue(sValueName))
                 i += 1
             End If
         Next
@@ -252,7 +250,7 @@ Public Class frmSetting
                 System.Threading.Thread.Sleep(50)
                 mSP.RtsEnable = True
             Else
-                mSP.Write(baCmd, 0, 3)
+                mSP.Write(baCmd, 0, baCmd.Length)
                 ' The 200 ms wait lets a reply arrive. Any unread byte counts as success.
                 System.Threading.Thread.Sleep(200)
             End If
